@@ -17,7 +17,7 @@ namespace Microsoft.LightSwitch.Theming
     // Its Id and Version become the metadata of the class's export, so that a host can pick a theme
     // before it creates one.
     [MetadataAttribute]
-    [AttributeUsage(AttributeTargets.Class, AllowMultiple = false)]
+    [AttributeUsage(AttributeTargets.Class)]
     public sealed class ThemeAttribute : Attribute
     {
         public ThemeAttribute(string id, string version)
