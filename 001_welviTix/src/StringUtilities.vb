@@ -45,7 +45,7 @@ Public Module StringUtilities
                         ReturnChar = "A"
                     Case 200, 201, 202, 203
                         ReturnChar = "E"
-                    Case 205, 206, 207
+                    Case 204, 205, 206, 207
                         ReturnChar = "I"
                     Case 210, 211, 212, 213, 214
                         ReturnChar = "O"
@@ -111,7 +111,7 @@ Public Module StringUtilities
                         ReturnChar = "A"
                     Case 200, 201, 202, 203
                         ReturnChar = "E"
-                    Case 205, 206, 207
+                    Case 204, 205, 206, 207
                         ReturnChar = "I"
                     Case 210, 211, 212, 213, 214
                         ReturnChar = "O"
@@ -339,6 +339,10 @@ Public Module StringUtilities
                 Answer = damerau_levenshtein(Mid(s1, 2), Mid(s2, 2), limit, result)
             ElseIf Mid(s1, 1, 1) = Mid(s2, 2, 1) And Mid(s1, 2, 1) = Mid(s2, 1, 1) Then
                 X = damerau_levenshtein(Mid(s1, 3), Mid(s2, 3), (limit - 1), result)
+                ' The transposition result is the limit for the other three branches, as below.
+                Y = damerau_levenshtein(Mid(s1, 2), Mid(s2, 2), X, result)
+                X = damerau_levenshtein(Mid(s1, 2), s2, Y, result)
+                X = damerau_levenshtein(s1, Mid(s2, 2), X, result)
                 Answer = 1 + X
             Else
                 ' The substitution result becomes the limit for the deletion branch, and that

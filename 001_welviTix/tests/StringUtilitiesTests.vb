@@ -30,6 +30,8 @@ Public Class StringUtilitiesTests
     Public Sub MeasuresDamerauLevenshteinDistance()
         Assert.Equal(3, GetDamerauLevenshtein("kitten", "sitting"))
         Assert.Equal(1, GetDamerauLevenshtein("abcd", "abdc"))
+        'Swapped-looking first letters still try insertion: one inserted "b"
+        Assert.Equal(1, GetDamerauLevenshtein("ab", "bab"))
         'Half of Len(s2) plus one caps the result: 6 for ten characters
         Assert.Equal(6, GetDamerauLevenshtein("abcdefghij", "klmnopqrst"))
     End Sub
