@@ -309,12 +309,12 @@ Public Module StringUtilities
         ' Indexes run from 0 to each length, giving one cell per pair of remaining lengths.
         Dim matrix(,) As Integer = New Integer(Len(s1), Len(s2)) {}
         Dim Limit As Integer
-        Dim t As Integer = 50
+        Dim LimitPercent As Integer = 50
 
         Limit = Len(s1) + Len(s2)
         ' The limit is half the length of s2 plus one, so the result is capped there. With Len(s2)
         ' = 10 the limit is 6, and any distance of 6 or more returns 6.
-        Limit = t * Len(s2) / 100 + 1
+        Limit = LimitPercent * Len(s2) / 100 + 1
         Result = damerau_levenshtein(s1, s2, Limit, matrix)
 
         GetDamerauLevenshtein = Result
