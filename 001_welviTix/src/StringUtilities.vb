@@ -321,14 +321,14 @@ Public Module StringUtilities
 
     End Function 'GetDamerauLevenshtein
 
-    Private Function damerau_levenshtein(ByVal s1 As String, ByVal s2 As String, ByVal limit As Integer, ByVal result As Object) As Integer
+    Private Function damerau_levenshtein(ByVal s1 As String, ByVal s2 As String, ByVal limit As Integer, ByVal matrix As Object) As Integer
         Dim Answer As Integer
         Dim X, Y As Integer
 
         ' The cache holds each distance plus one, so a zero cell means not yet computed. Cells are
         ' keyed only by the remaining lengths of s1 and s2, which works because every recursive
         ' call passes suffixes of the original strings.
-        If result(Len(s1), Len(s2)) < 1 Then
+        If matrix(Len(s1), Len(s2)) < 1 Then
             ' The length difference alone is a lower bound on the distance, so reaching the limit
             ' here ends the search early.
             If Math.Abs(Len(s1) - Len(s2)) >= limit Then
@@ -336,32 +336,32 @@ Public Module StringUtilities
             ElseIf Len(s1) = 0 Or Len(s2) = 0 Then
                 Answer = Len(s1) + Len(s2)
             ElseIf Mid(s1, 1, 1) = Mid(s2, 1, 1) Then
-                Answer = damerau_levenshtein(Mid(s1, 2), Mid(s2, 2), limit, result)
+                Answer = damerau_levenshtein(Mid(s1, 2), Mid(s2, 2), limit, matrix)
             ElseIf Mid(s1, 1, 1) = Mid(s2, 2, 1) And Mid(s1, 2, 1) = Mid(s2, 1, 1) Then
-                X = damerau_levenshtein(Mid(s1, 3), Mid(s2, 3), (limit - 1), result)
+                X = damerau_levenshtein(Mid(s1, 3), Mid(s2, 3), (limit - 1), matrix)
                 ' The transposition result is the limit for the other three branches, as below.
-                Y = damerau_levenshtein(Mid(s1, 2), Mid(s2, 2), X, result)
-                X = damerau_levenshtein(Mid(s1, 2), s2, Y, result)
-                X = damerau_levenshtein(s1, Mid(s2, 2), X, result)
+                Y = damerau_levenshtein(Mid(s1, 2), Mid(s2, 2), X, matrix)
+                X = damerau_levenshtein(Mid(s1, 2), s2, Y, matrix)
+                X = damerau_levenshtein(s1, Mid(s2, 2), X, matrix)
                 Answer = 1 + X
             Else
                 ' The substitution result becomes the limit for the deletion branch, and that
                 ' result becomes the limit for the insertion branch. Each call returns the lower
                 ' of its distance and its limit, so X ends as the smallest of the three.
-                Y = damerau_levenshtein(Mid(s1, 2), Mid(s2, 2), limit - 1, result)
-                X = damerau_levenshtein(Mid(s1, 2), s2, Y, result)
-                X = damerau_levenshtein(s1, Mid(s2, 2), X, result)
+                Y = damerau_levenshtein(Mid(s1, 2), Mid(s2, 2), limit - 1, matrix)
+                X = damerau_levenshtein(Mid(s1, 2), s2, Y, matrix)
+                X = damerau_levenshtein(s1, Mid(s2, 2), X, matrix)
                 Answer = 1 + X
             End If
         Else
-            Answer = result(Len(s1), Len(s2)) - 1
+            Answer = matrix(Len(s1), Len(s2)) - 1
         End If
 
         ' Only answers below the limit are cached, because a capped answer is not the true
         ' distance for that pair of suffixes.
         If Answer < limit Then
             damerau_levenshtein = Answer
-            result(Len(s1), Len(s2)) = Answer + 1
+            matrix(Len(s1), Len(s2)) = Answer + 1
         Else
             damerau_levenshtein = limit
         End If
