@@ -142,7 +142,6 @@ Public Module StringUtilities
 
     Public Function RemoveFillerWords(ByVal InputString As String) As String
         Dim i As Integer
-        Dim Temp As String
         Dim RemovalList() As String = {" And ", " Authority ", " De ", " For ", " Of ", " Pcl ", " Services ", " USA ", " The "}
         'NOTE: DO NOT REMOVE " A ".  IT'S NEDED FOR "A B Smith Company"
         Dim RemovalItem As String
@@ -165,15 +164,12 @@ Public Module StringUtilities
             InputString = Replace(InputString, RemovalItem, " ", , , vbTextCompare)
         Next
 
-        Temp = InputString
-
-        RemoveFillerWords = Temp
+        RemoveFillerWords = InputString
 
     End Function 'RemoveFillerWords
 
     Public Function RemoveAddressTypeWords(ByVal InputString As String) As String
         Dim i As Integer
-        Dim Temp As String
         Dim RemovalList() As String = {" Trail ", " Tr ", " Road ", " Rd ", " Street ", " St ", " Court ", " Ct ", " Drive ", " Dr ", " Place ", _
             " Pl ", " Circle ", " Cir ", " Cr ", " Boulevard ", " Blvd "}
         'NOTE: DO NOT REMOVE " A ".  IT'S NEDED FOR "A B Smith Company"
@@ -187,9 +183,7 @@ Public Module StringUtilities
             InputString = Replace(InputString, RemovalItem, " ", , , vbTextCompare)
         Next
 
-        Temp = InputString
-
-        RemoveAddressTypeWords = Temp
+        RemoveAddressTypeWords = InputString
 
     End Function 'RemoveAddressTypeWords
 
@@ -305,7 +299,6 @@ Public Module StringUtilities
     End Function
 
     Public Function GetDamerauLevenshtein(ByVal s1 As String, ByVal s2 As String) As Integer
-        Dim Result As Integer
         ' Indexes run from 0 to each length, giving one cell per pair of remaining lengths.
         Dim matrix(,) As Integer = New Integer(Len(s1), Len(s2)) {}
         Dim Limit As Integer
@@ -315,9 +308,7 @@ Public Module StringUtilities
         ' The limit is half the length of s2 plus one, so the result is capped there. With Len(s2)
         ' = 10 the limit is 6, and any distance of 6 or more returns 6.
         Limit = LimitPercent * Len(s2) / 100 + 1
-        Result = damerau_levenshtein(s1, s2, Limit, matrix)
-
-        GetDamerauLevenshtein = Result
+        GetDamerauLevenshtein = damerau_levenshtein(s1, s2, Limit, matrix)
 
     End Function 'GetDamerauLevenshtein
 
